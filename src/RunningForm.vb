@@ -41,10 +41,6 @@ Partial Public Class RunningForm
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Determine if VISA is installed
-        error1 = 3
-        Console.Write(error1)
-        Console.WriteLine()
-        End
         ' error1 starts at 3 and is only ever lowered by the checks below.
         error1 = 3
         val = Visa.OpenDefaultRM(session)
@@ -67,7 +63,6 @@ Partial Public Class RunningForm
 
         Console.Write(error1)
         Console.WriteLine()
-        End
         'end of determining if VISA is installed
 
         Filename = "project.lua"
