@@ -108,7 +108,7 @@ Partial Public Class RunningForm
     End Sub
     Private Sub ExitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         panel1.Text = "Aborting Test..."
-        If MyLuaThread.ThreadState = Threading.ThreadState.Running Then
+        If (MyLuaThread.ThreadState And Not (Threading.ThreadState.WaitSleepJoin Or Threading.ThreadState.Background)) = Threading.ThreadState.Running Then
             MyLuaThread.Suspend()
             MyResetThread.Start()
         Else
@@ -135,9 +135,9 @@ Partial Public Class RunningForm
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AbortTest.Click
         panel1.Text = "Aborting Test..."
-        ' A thread that is sleeping or waiting reports WaitSleepJoin, not Running, and takes the
-        ' Else branch.
-        If MyLuaThread.ThreadState = Threading.ThreadState.Running Then
+        ' A thread that is sleeping, waiting or in the background still runs the script, so it takes
+        ' the reset branch too.
+        If (MyLuaThread.ThreadState And Not (Threading.ThreadState.WaitSleepJoin Or Threading.ThreadState.Background)) = Threading.ThreadState.Running Then
             MyLuaThread.Suspend()
             MyResetThread.Start()
         Else

@@ -2,7 +2,8 @@
 ' can be had here. VISA_INSTRUMENTS lists the resource names of the instruments present, separated
 ' by ";" (GPIB0::24::INSTR); without it VISA counts as not installed. An instrument keeps the value
 ' of each "HEADER value" command it is sent, answers a "HEADER?" query on the next read (0 when
-' nothing was set) and echoes every command on standard error.
+' nothing was set; a read with no query before it times out after 2 s) and echoes every command on
+' standard error.
 Public Class Visa
     Const VI_SUCCESS As Integer = 0
     Const VI_ERROR_SYSTEM_ERROR As Integer = &HBFFF0000
@@ -57,7 +58,11 @@ Public Class Visa
     Public Shared Function Read(ByVal vi As IntPtr, ByVal buf As Byte(), ByVal count As Integer, ByRef retCount As Integer) As Integer
         Dim name As String = Instrument(vi)
         If name Is Nothing Then Return VI_ERROR_INV_OBJECT
-        If Not Replies.ContainsKey(name) Then Return VI_ERROR_TMO
+        If Not Replies.ContainsKey(name) Then
+            ' Nothing to answer: the read waits out VISA's default timeout of 2 s, as an instrument's does.
+            Threading.Thread.Sleep(2000)
+            Return VI_ERROR_TMO
+        End If
         Dim reply As Byte() = Text.Encoding.ASCII.GetBytes(Replies(name))
         Replies.Remove(name)
         retCount = Math.Min(count, reply.Length)

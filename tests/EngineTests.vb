@@ -57,10 +57,13 @@ Public Class EngineTests
         Assert.Contains("GPIB0::9::INSTR: VISA status -1073807343", result(0))
     End Sub
 
-    <Fact>
-    Public Sub AbortZeroesTheBenchAndAddsTheStatus()
+    ' Abort comes while the script computes, or while it waits on the instrument (WaitSleepJoin).
+    <Theory>
+    <InlineData("local x = 0 while true do x = x + 1 end")>
+    <InlineData("while true do pcall(read, 'GPIB0::24::INSTR') end")>
+    Public Sub AbortZeroesTheBenchAndAddsTheStatus(ByVal work As String)
         Dim result = Run(Instrument, "local f = io.open('data.txt', 'w') f:write('started') f:close()" & vbLf &
-            "write('GPIB0::24::INSTR', ':SOUR:VOLT 5')" & vbLf & "local x = 0 while true do x = x + 1 end", ":SOUR:VOLT 5")
+            "write('GPIB0::24::INSTR', ':SOUR:VOLT 5')" & vbLf & work, ":SOUR:VOLT 5")
         Assert.Contains("STATUS: 3", result(0))
         Assert.EndsWith("STATUS: 1", DataFile())
         Assert.Contains(":SOUR:VOLT 5" & vbLf & Instrument & " <- :SOUR:VOLT 0", result(1))
