@@ -27,7 +27,7 @@ Partial Public Class RunningForm
         InitializeComponent()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeginTest.Click
+    Private Sub BeginTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeginTest.Click
         BeginTest.Enabled = False
         panel1.Text = "Running test script..."
         Cursor = Cursors.Default
@@ -39,7 +39,7 @@ Partial Public Class RunningForm
     End Sub
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub RunningForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Determine if VISA is installed
         ' error1 starts at 3 and is only ever lowered by the checks below.
         error1 = 3
@@ -133,7 +133,7 @@ Partial Public Class RunningForm
         sw.Close()
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AbortTest.Click
+    Private Sub AbortTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AbortTest.Click
         panel1.Text = "Aborting Test..."
         ' A thread that is sleeping, waiting or in the background still runs the script, so it takes
         ' the reset branch too.
