@@ -1,7 +1,7 @@
 Imports System.IO
 Partial Public Class RunningForm
     Inherits System.Windows.Forms.Form
-    Public Shared FileString As String = New String("  ")
+    Public Shared FileString As String = "  "
     Public Shared LuaReset As New ResetThread
     ''' <summary>
     ''' A Thread can be started only once, so a second abort on this form throws
@@ -17,7 +17,6 @@ Partial Public Class RunningForm
     Public MyLuaThread As New Threading.Thread(AddressOf LuaThread.StartLua)
     Dim sr As StreamReader
     Dim FileBuffer As String
-    Dim Data As String
     Private Shared myVisa_direct As Visa
     Shared session As System.IntPtr
     Shared val, error1 As Integer
@@ -128,8 +127,7 @@ Partial Public Class RunningForm
         FileBuffer = reader.ReadToEnd()
         reader.Close()
         Dim sw As New StreamWriter(FileName)
-        Data = FileBuffer + "STATUS: " + status_value
-        sw.Write(Data)
+        sw.Write(FileBuffer + "STATUS: " + status_value)
         sw.Close()
     End Sub
 
@@ -155,7 +153,6 @@ Partial Public Class RunningForm
     ''' Windows Forms needs a single-threaded apartment on the UI thread.
     ''' </summary>
     <STAThread()> Public Shared Sub Main()
-        Dim x As New RunningForm
-        Application.Run(x)
+        Application.Run(New RunningForm)
     End Sub
 End Class

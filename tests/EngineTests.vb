@@ -53,8 +53,7 @@ Public Class EngineTests
 
     <Fact>
     Public Sub WriteToAMissingInstrumentPrintsTheError()
-        Dim result = Run(Instrument, "write('GPIB0::9::INSTR', '*RST')")
-        Assert.Contains("GPIB0::9::INSTR: VISA status -1073807343", result(0))
+        Assert.Contains("GPIB0::9::INSTR: VISA status -1073807343", Run(Instrument, "write('GPIB0::9::INSTR', '*RST')")(0))
     End Sub
 
     ' Abort comes while the script computes, or while it waits on the instrument (WaitSleepJoin).
